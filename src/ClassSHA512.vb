@@ -12,7 +12,7 @@ Public Class ClassSHA512
         'used to get SHA512 of the file content
 
         Dim input As FileStream = New FileStream(SourceFile, FileMode.Open)
-        Dim contents(input.Length) As Byte
+        Dim contents(input.Length - 1) As Byte
         input.Read(contents, 0, input.Length)
         input.Close()
 

@@ -742,7 +742,7 @@ Public Class FormImportRules
         Dim SQLcurrent As String
         Dim intStatement As Integer = 0
 
-        Dim prevpos As Long = 0
+        Dim prevpos As Integer = 0
         i = SQL.IndexOf(";")
         ' A semicolon at index 0, or none at all, takes the single-statement path. All SQL built
         ' in ValidateImportRule ends with ";", so it always takes the loop. Any text after the
