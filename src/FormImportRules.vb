@@ -160,8 +160,10 @@ Public Class FormImportRules
             Log("Conflicting rules: " & DataGridViewConflicts.Rows.Count.ToString)
 
             ' ShowDialog cannot be called on a form that is already visible, so the form is hidden
-            ' first. ShowDialog then blocks until the user imports or cancels.
+            ' first; its handle is made anew, or under Mono the dialog opens disabled. ShowDialog
+            ' then blocks until the user imports or cancels.
             Me.Hide()
+            Me.RecreateHandle()
             Me.ShowDialog()
 
         End If
@@ -250,8 +252,9 @@ Public Class FormImportRules
         End If
 
         drCurrent = cmdCurrent.ExecuteReader
-        ' With no action rows the method returns before ForRule.Action is assigned.
+        ' With no action rows the rule gets no actions.
         If drCurrent.HasRows = False Then
+            ForRule.Action = ca
             drCurrent.Close()
             Exit Sub
         End If
@@ -412,7 +415,7 @@ Public Class FormImportRules
         strActionSQL = strReplaceSQL
 
         'Replace SQL command to also update rule details
-        strReplaceSQL = "DELETE FROM RuleActions WHERE RuleID=" & theRule.id.ToString & "; "
+        strReplaceSQL = "DELETE FROM RuleActions WHERE RuleID=" & NewRule.id.ToString & "; "
         strReplaceSQL = strReplaceSQL & strActionSQL
 
         If DoesResembleRule = True Then
@@ -424,9 +427,9 @@ Public Class FormImportRules
                 With .Rows(intNewRow)
                     .Cells("NewRuleDescription").Value = RuleDescription(theRule)
                     .Cells("ExistingRuleDescription").Value = RuleDescription(NewRule)
-                    .Cells("SQLImport").Value = strActionSQL.Replace("[#RuleID#]", theRule.id.ToString)
+                    .Cells("SQLImport").Value = strActionSQL.Replace("[#RuleID#]", NewRule.id.ToString)
                     .Cells("SQLImport").Tag = lstActionValues
-                    .Cells("SQLReplace").Value = strReplaceSQL.Replace("[#RuleID#]", theRule.id.ToString)
+                    .Cells("SQLReplace").Value = strReplaceSQL.Replace("[#RuleID#]", NewRule.id.ToString)
                     lstValues = New List(Of Object())
                     ' The DELETE is statement 0 of the replace SQL. This empty entry keeps the
                     ' action value arrays aligned with statements 1..n.

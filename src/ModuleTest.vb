@@ -1,27 +1,21 @@
 Module ModuleTest
 
     ''' <summary>
-    ''' Only constructs ClassSHA512; TestImport and TestLog are never called from here.
+    ''' Given the current rules database and the import database (and optionally a log file) on the
+    ''' command line, opens the Import Rules dialog; otherwise only constructs ClassSHA512.
     ''' </summary>
     Sub Main()
         Dim objSHA As New ClassSHA512
+        Dim args = My.Application.CommandLineArgs
+        If args.Count >= 2 Then
+            TestImport(args(0), args(1), If(args.Count > 2, args(2), ""))
+        End If
     End Sub
 
-    Sub TestImport()
+    Sub TestImport(ByVal strSource As String, ByVal strTarget As String, ByVal strLogFile As String)
         Dim objImport As New FormImportRules
-        Dim strSource As String
-        Dim strTarget As String
 
-        strSource = "C:\Documents and Settings\QuabeNor\Application Data\Rules Manager\Outlook\Rules.mdb"
-        strTarget = "S:\TEMP\Rul8EE.tmp\Rules.mdb"
-
-        ' Shown during the import and hidden after; ShowDialog then blocks until the user closes
-        ' it.
-        objImport.Show()
-        objImport.ImportRules(strSource, strTarget, "")
-        objImport.Hide()
-
-        objImport.ShowDialog()
+        objImport.ImportRules(strSource, strTarget, strLogFile)
 
     End Sub
 
