@@ -78,7 +78,7 @@ Public Class ClassLogFile
             End If
 
             'add date and time
-            strLogEntryText = strLogEntryText & Format(Now(), "dd/MM/yyyy hh:mm:ss")
+            strLogEntryText = strLogEntryText & Format(Now(), "dd/MM/yyyy HH:mm:ss")
 
             'add log entry
             strLogEntryText = strLogEntryText & "   " & LogEntry
@@ -93,7 +93,7 @@ Public Class ClassLogFile
 
             'create new log entry if this log file is larger than 1 Mega
             If lngMaxLogSize > 0 And objFileInfo.Length > lngMaxLogSize Then
-                strBackupLogfilename = objFileInfo.Name & " ending " & Format(Now(), "dd-MM-yy hh.mm.ss") & "." & objFileInfo.Extension
+                strBackupLogfilename = IO.Path.Combine(objFileInfo.DirectoryName, IO.Path.GetFileNameWithoutExtension(objFileInfo.Name) & " ending " & Format(Now(), "dd-MM-yy HH.mm.ss") & objFileInfo.Extension)
                 objFileInfo.MoveTo(strBackupLogfilename)
             End If
 
@@ -114,7 +114,7 @@ Public Class ClassLogFile
         If blnListBoxEnabled Then
             Try
                 REM add entry to listbox if this has been enabled
-                oListBox.Items.Add(Format(Now(), "dd/MM/yyyy hh:mm:ss") & "  " & LogEntry)
+                oListBox.Items.Add(Format(Now(), "dd/MM/yyyy HH:mm:ss") & "  " & LogEntry)
             Catch
             End Try
         End If

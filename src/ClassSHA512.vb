@@ -11,10 +11,11 @@ Public Class ClassSHA512
     Public Function FileSHA512(ByVal SourceFile As String) As String
         'used to get SHA512 of the file content
 
-        Dim input As FileStream = New FileStream(SourceFile, FileMode.Open)
-        Dim contents(input.Length - 1) As Byte
-        input.Read(contents, 0, input.Length)
-        input.Close()
+        Dim contents() As Byte
+        Using input As FileStream = New FileStream(SourceFile, FileMode.Open, FileAccess.Read)
+            ReDim contents(input.Length - 1)
+            input.Read(contents, 0, input.Length)
+        End Using
 
         Dim shaM As New SHA512Managed
         Dim result As Byte() = shaM.ComputeHash(contents)

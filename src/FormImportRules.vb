@@ -106,36 +106,42 @@ Public Class FormImportRules
         Try
             With drCurrent
                 Do While .Read
-                    With theRule
-                        'Read all rules from import database
-                        .id = drCurrent("ID")
-                        .fromEmail = drCurrent("FromEmail")
-                        .toEmail = drCurrent("ToEmail")
-                        .SubjectContains = drCurrent("SubjectContains")
-                        .BodyContains = drCurrent("BodyContains")
-                        .StopProcessing = drCurrent("StopProcessing")
-                        .IncomingRule = drCurrent("IncomingRule")
-                        ' RuleName may be NULL in the import database. The other columns are read
-                        ' without a NULL check.
-                        If Not (drCurrent.IsDBNull(drCurrent.GetOrdinal("RuleName"))) Then
-                            .Name = drCurrent("RuleName")
-                        Else
-                            .Name = ""
-                        End If
-                        .Priority = drCurrent("Priority")
+                    ' A rule that cannot be read or compared is logged and skipped; the others go on.
+                    Try
+                        With theRule
+                            'Read all rules from import database
+                            .id = drCurrent("ID")
+                            .fromEmail = drCurrent("FromEmail")
+                            .toEmail = drCurrent("ToEmail")
+                            .SubjectContains = drCurrent("SubjectContains")
+                            .BodyContains = drCurrent("BodyContains")
+                            .StopProcessing = drCurrent("StopProcessing")
+                            .IncomingRule = drCurrent("IncomingRule")
+                            ' RuleName may be NULL in the import database. The other columns are read
+                            ' without a NULL check.
+                            If Not (drCurrent.IsDBNull(drCurrent.GetOrdinal("RuleName"))) Then
+                                .Name = drCurrent("RuleName")
+                            Else
+                                .Name = ""
+                            End If
+                            .Priority = drCurrent("Priority")
 
-                        'Get all actions for this rule
-                        ReadRuleActions(theRule, True)
+                            'Get all actions for this rule
+                            ReadRuleActions(theRule, True)
 
-                        'Validate rule and do import if necessary
-                        ValidateImportRule()
-                    End With
+                            'Validate rule and do import if necessary
+                            ValidateImportRule()
+                        End With
+                    Catch ex As Exception
+                        Log(ex.Message)
+                    End Try
 
                     ProgressBarImport.Value += 1
                     ProgressBarImport.Refresh()
                 Loop
             End With
-        Catch
+        Catch ex As Exception
+            Log(ex.Message)
         End Try
 
         drCurrent.Close()
@@ -211,6 +217,8 @@ Public Class FormImportRules
             If Rule1.Action.Copy(i) <> Rule2.Action.Copy(i) Then Identical = False
             If Rule1.Action.ChangeImportanceTo(i) <> Rule2.Action.ChangeImportanceTo(i) Then Identical = False
             If Rule1.Action.MarkAsRead(i) <> Rule2.Action.MarkAsRead(i) Then Identical = False
+            If Rule1.Action.ForwardTo(i) <> Rule2.Action.ForwardTo(i) Then Identical = False
+            If Rule1.Action.AutoReply(i) <> Rule2.Action.AutoReply(i) Then Identical = False
 
             If Identical = False Then
                 Exit For
@@ -233,6 +241,7 @@ Public Class FormImportRules
         'Initialize rule actions
         ca = theRule.Action
         ca.ActionCount = 0
+        ca.Delete = False
         ReDim ca.TargetFolder(0)
         ReDim ca.ForwardTo(0)
         ReDim ca.Copy(0)
@@ -280,6 +289,7 @@ Public Class FormImportRules
                 .MarkAsRead(.ActionCount) = drCurrent("MarkAsRead")
                 .ChangeImportanceTo(.ActionCount) = drCurrent("ChangeImportanceTo")
                 .AutoReply(.ActionCount) = drCurrent("AutoReply").ToString
+                .Delete = drCurrent("Delete")
 
                 .ActionCount += 1
             End With
@@ -776,6 +786,8 @@ Public Class FormImportRules
                     End If
                 Catch ex As Exception
                     Log(ex.Message & ": " & SQLcurrent)
+                    ' Later statements that need the ID of a row the first statement failed to add are not run.
+                    If prevpos = 0 And SQL.Contains("[#RuleID#]") Then Exit Do
                 End Try
 
                 ' The ID of the row added by the first statement is read with @@identity on the

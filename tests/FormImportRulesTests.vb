@@ -23,11 +23,11 @@ Public Class FormImportRulesTests
             "INSERT INTO RuleActions (RuleID, TargetFolder) VALUES (1, 'Inbox\Dup'), (2, 'Inbox\News'), (3, 'Inbox\Promo'), (4, 'Inbox\Keep');")
         Execute(importDB, schema &
             "INSERT INTO Rules (ID, RuleName, FromEmail, SubjectContains, IncomingRule, StopProcessing) VALUES " &
-            "(10, 'Dup', 'dup@x.com', '', 1, 0), (11, 'News', 'news@list.org', '', 1, 1), (12, 'Promo', 'promo@shop.com', '', 1, 0), " &
-            "(13, 'Keep', 'keep@x.com', '', 1, 0), (14, 'Boss', 'boss@x.com', 'urgent', 1, 1), (15, 'Quiet', 'quiet@x.com', '', 1, 0);" &
-            "INSERT INTO RuleActions (RuleID, Copy, TargetFolder, ForwardTo, MarkAsRead, ChangeImportanceTo) VALUES " &
-            "(10, 0, 'Inbox\Dup', '', 0, ''), (11, 1, 'Archive\News', '', 1, ''), (12, 0, 'Trash', '', 0, ''), (13, 0, 'Inbox\Other', '', 0, ''), " &
-            "(14, 0, 'Inbox\Boss', '', 0, 'H'), (14, 0, '', 'me@home.org', 0, '');")
+            "(10, 'Dup', 'dup@x.com', '', 1, 0), (11, 'News', 'news@list.org', '', 1, 1), (12, 'Promo', 'promo@shop.com', '', 1, 0), (13, 'Bad', 'bad@x.com', NULL, 1, 0), " &
+            "(14, 'Boss', 'boss@x.com', 'urgent', 1, 1), (15, 'Quiet', 'quiet@x.com', '', 1, 0), (16, 'Keep', 'keep@x.com', '', 1, 0);" &
+            "INSERT INTO RuleActions (RuleID, Copy, TargetFolder, ForwardTo, [Delete], MarkAsRead, ChangeImportanceTo) VALUES " &
+            "(10, 0, 'Inbox\Dup', '', 0, 0, ''), (11, 1, 'Archive\News', '', 0, 1, ''), (12, 0, 'Inbox\Promo', 'promo@home.org', 0, 0, ''), (16, 0, 'Inbox\Keep', '', 1, 0, ''), " &
+            "(14, 0, 'Inbox\Boss', '', 1, 0, 'H'), (14, 0, '', 'me@home.org', 1, 0, '');")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -82,7 +82,7 @@ Public Class FormImportRulesTests
     End Sub
 
     Private Function CurrentActions() As String
-        Return Execute(currentDB, "SELECT RuleID, Copy, TargetFolder, ForwardTo, MarkAsRead, ChangeImportanceTo FROM RuleActions ORDER BY RuleID, ID")
+        Return Execute(currentDB, "SELECT RuleID, Copy, TargetFolder, ForwardTo, [Delete], MarkAsRead, ChangeImportanceTo FROM RuleActions ORDER BY RuleID, ID")
     End Function
 
     <Fact>
@@ -125,6 +125,7 @@ Public Class FormImportRulesTests
         Assert.Equal("1", duplicates)
         Dim log = File.ReadAllText(logName)
         Assert.Contains("Duplicate rules: 1", log)
+        Assert.Contains("Import Rules: Conversion from type 'DBNull' to type 'String' is not valid.", log)
         Assert.Contains("New rules: 2", log)
         Assert.Contains("Conflicting rules: 3", log)
         Assert.Equal("4", Execute(currentDB, "SELECT COUNT(*) FROM Rules"))
@@ -168,11 +169,11 @@ Public Class FormImportRulesTests
 
         Assert.Equal("5|Boss|boss@x.com|urgent|True|True;6|Quiet|quiet@x.com||True|False",
                      Execute(currentDB, "SELECT ID, RuleName, FromEmail, SubjectContains, IncomingRule, StopProcessing FROM Rules WHERE ID > 4"))
-        Assert.Equal("1|False|Inbox\Dup||False|;" &
-                     "2|True|Archive\News||True|;" &
-                     "3|False|Inbox\Promo||False|;3|False|Trash||False|;" &
-                     "4|False|Inbox\Keep||False|;" &
-                     "5|False|Inbox\Boss||False|H;5|False||me@home.org|False|", CurrentActions())
+        Assert.Equal("1|False|Inbox\Dup||False|False|;" &
+                     "2|True|Archive\News||False|True|;" &
+                     "3|False|Inbox\Promo||False|False|;3|False|Inbox\Promo|promo@home.org|False|False|;" &
+                     "4|False|Inbox\Keep||False|False|;" &
+                     "5|False|Inbox\Boss||True|False|H;5|False||me@home.org|True|False|", CurrentActions())
     End Sub
 
 End Class

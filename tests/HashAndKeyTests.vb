@@ -11,6 +11,10 @@ Public Class HashAndKeyTests
             Dim expected = New UnicodeEncoding().GetString(SHA512.Create().ComputeHash(Encoding.ASCII.GetBytes("abc")))
 
             Assert.Equal(expected, New RalriTia.ClassSHA512().FileSHA512(fileName))
+            ' Another reader that lets others only read, as a file open elsewhere does.
+            Using reader As New FileStream(fileName, FileMode.Open, FileAccess.Read, FileShare.Read)
+                Assert.Equal(expected, New RalriTia.ClassSHA512().FileSHA512(fileName))
+            End Using
         Finally
             File.Delete(fileName)
         End Try
@@ -27,6 +31,7 @@ Public Class HashAndKeyTests
 
         Dim encrypter As New RSACryptoServiceProvider()
         encrypter.FromXmlString(pair.PublicKey.m_strKey)
+        Assert.Equal(2048, encrypter.KeySize)
         Dim decrypter As New RSACryptoServiceProvider()
         decrypter.FromXmlString(pair.PrivateKey.m_strKey)
         Dim secret = Encoding.UTF8.GetBytes("secret")

@@ -26,22 +26,16 @@ Public Class LogFileTests
 
     <Fact>
     Public Sub AddLogPastMaxSizeRenamesTheOldFileAndStartsAFreshOne()
-        Dim before = Environment.CurrentDirectory
-        ' The old file is renamed into the current directory.
-        Environment.CurrentDirectory = folder
-        Try
-            Dim log As New RalriTia.ClassLogFile(logName, 10)
-            log.AddLog("old entry")
-            log.AddLog("new entry")
-        Finally
-            Environment.CurrentDirectory = before
-        End Try
+        Dim log As New RalriTia.ClassLogFile(logName, 10)
+        log.AddLog("old entry")
+        log.AddLog("new entry")
 
         Dim lines = File.ReadAllLines(logName)
         Assert.Single(lines)
         Assert.EndsWith("   new entry", lines(0))
-        Dim renamed = Directory.GetFiles(folder, "test.log ending *")
+        Dim renamed = Directory.GetFiles(folder, "test ending *")
         Assert.Single(renamed)
+        Assert.Matches("^test ending \d\d-\d\d-\d\d \d\d\.\d\d\.\d\d\.log$", Path.GetFileName(renamed(0)))
         Assert.EndsWith("   old entry", File.ReadAllText(renamed(0)).TrimEnd())
     End Sub
 

@@ -11,7 +11,7 @@ Public Class PublicKeyGenerator
         ' Machine key store keeps the container out of the user profile, so no loaded profile is
         ' needed.
         CspParams.Flags = CspProviderFlags.UseMachineKeyStore
-        Dim RSA As New RSACryptoServiceProvider(CspParams)
+        Dim RSA As New RSACryptoServiceProvider(2048, CspParams)
 
         Return RSA
 
@@ -40,6 +40,7 @@ Public Class PublicKeyGenerator
         PublicKey.m_strKey = RAS.ToXmlString(False) 'Get xml for public key
         ' True adds the private parameters to the XML, so this string must stay secret.
         PrivateKey.m_strKey = RAS.ToXmlString(True) 'Get xml for private key
+        RAS.Dispose() 'Release the key container
 
         Return KeyPair
 
