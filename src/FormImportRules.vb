@@ -322,7 +322,7 @@ Public Class FormImportRules
         Dim cmdCurrent As OleDb.OleDbCommand
         Dim drCurrent As OleDb.OleDbDataReader
         Dim SQL As String
-        Dim NewRule As RULE
+        Dim ExistingRule As RULE
         Dim i As Long
         Dim strReplaceSQL As String, strSQL As String, strActionSQL As String
         Dim intNewRow As Integer 'Row index of new row
@@ -355,7 +355,7 @@ Public Class FormImportRules
             'Show results
             drCurrent.Read()
             'Retrieve rule
-            With NewRule
+            With ExistingRule
                 .id = drCurrent("ID")
                 .fromEmail = drCurrent("FromEmail")
                 .toEmail = drCurrent("ToEmail")
@@ -373,11 +373,11 @@ Public Class FormImportRules
                 End Try
 
                 'Get all actions for this rule
-                ReadRuleActions(NewRule, False)
+                ReadRuleActions(ExistingRule, False)
             End With
 
             'Check if rules are identical
-            If RulesAreIdentical(NewRule, theRule) = True Then
+            If RulesAreIdentical(ExistingRule, theRule) = True Then
                 'Rules are identical, so discard import
                 drCurrent.Close()
                 cmdCurrent.Dispose()
@@ -425,7 +425,7 @@ Public Class FormImportRules
         strActionSQL = strReplaceSQL
 
         'Replace SQL command to also update rule details
-        strReplaceSQL = "DELETE FROM RuleActions WHERE RuleID=" & NewRule.id.ToString & "; "
+        strReplaceSQL = "DELETE FROM RuleActions WHERE RuleID=" & ExistingRule.id.ToString & "; "
         strReplaceSQL = strReplaceSQL & strActionSQL
 
         If DoesResembleRule = True Then
@@ -436,10 +436,10 @@ Public Class FormImportRules
 
                 With .Rows(intNewRow)
                     .Cells("NewRuleDescription").Value = RuleDescription(theRule)
-                    .Cells("ExistingRuleDescription").Value = RuleDescription(NewRule)
-                    .Cells("SQLImport").Value = strActionSQL.Replace("[#RuleID#]", NewRule.id.ToString)
+                    .Cells("ExistingRuleDescription").Value = RuleDescription(ExistingRule)
+                    .Cells("SQLImport").Value = strActionSQL.Replace("[#RuleID#]", ExistingRule.id.ToString)
                     .Cells("SQLImport").Tag = lstActionValues
-                    .Cells("SQLReplace").Value = strReplaceSQL.Replace("[#RuleID#]", NewRule.id.ToString)
+                    .Cells("SQLReplace").Value = strReplaceSQL.Replace("[#RuleID#]", ExistingRule.id.ToString)
                     lstValues = New List(Of Object())
                     ' The DELETE is statement 0 of the replace SQL. This empty entry keeps the
                     ' action value arrays aligned with statements 1..n.
@@ -750,7 +750,7 @@ Public Class FormImportRules
         'Passed SQL statement can have multiple statements, separated by ;
         'Values holds the parameter values of each statement, in order
 
-        Dim i As Integer, lngNewID As Long, getID As Integer
+        Dim i As Integer, lngNewID As Long, intRecordsAffected As Integer
         Dim cmd As OleDb.OleDbCommand
         Dim SQLcurrent As String
         Dim intStatement As Integer = 0
@@ -777,9 +777,9 @@ Public Class FormImportRules
 
                 'Execute SQL statement
                 Try
-                    If getID > -1 Then
+                    If intRecordsAffected > -1 Then
                         'Return value from first query only
-                        getID = cmd.ExecuteNonQuery
+                        intRecordsAffected = cmd.ExecuteNonQuery
                     Else
                         'Return value is ignored
                         cmd.ExecuteNonQuery()
@@ -820,7 +820,7 @@ Public Class FormImportRules
                 intStatement += 1
             Loop
 
-            ExecuteMultiSQLStatement = getID
+            ExecuteMultiSQLStatement = intRecordsAffected
         Else
             'Single SQL Statement
             Try

@@ -4,23 +4,23 @@ Namespace RSA
 ''' </summary>
 Public Class KeyPair
 
-    Private m_strPublicKey As Key
-    Private m_strPrivateKey As Key
+    Private m_objPublicKey As Key
+    Private m_objPrivateKey As Key
 
     Public Property PublicKey() As Key
         Get
-            Return m_strPublicKey
+            Return m_objPublicKey
         End Get
         Set(ByVal Value As Key)
-            m_strPublicKey = Value
+            m_objPublicKey = Value
         End Set
     End Property
     Public Property PrivateKey() As Key
         Get
-            Return m_strPrivateKey
+            Return m_objPrivateKey
         End Get
         Set(ByVal Value As Key)
-            m_strPrivateKey = Value
+            m_objPrivateKey = Value
         End Set
     End Property
 End Class

@@ -19,14 +19,14 @@ Public Class PublicKeyGenerator
 
     Public Function MakeKeyPair() As KeyPair
 
-        Dim RAS As System.Security.Cryptography.RSA
+        Dim RSA As System.Security.Cryptography.RSA
         Dim KeyPair As KeyPair
         Dim PublicKey As Key
         Dim PrivateKey As Key
 
         ' Both keys come from this one instance, so they form a matching pair; each call makes a
         ' new key.
-        RAS = GetRSA() 'Get instance of RSA
+        RSA = GetRSA() 'Get instance of RSA
         PublicKey = New Key
         PrivateKey = New Key
         KeyPair = New KeyPair 'Create new key pair
@@ -37,10 +37,10 @@ Public Class PublicKeyGenerator
         PublicKey.KeyType = Key.KeyTypeEnum.PublicKey
         PrivateKey.KeyType = Key.KeyTypeEnum.PrivateKey
 
-        PublicKey.m_strKey = RAS.ToXmlString(False) 'Get xml for public key
+        PublicKey.m_strKey = RSA.ToXmlString(False) 'Get xml for public key
         ' True adds the private parameters to the XML, so this string must stay secret.
-        PrivateKey.m_strKey = RAS.ToXmlString(True) 'Get xml for private key
-        RAS.Dispose() 'Release the key container
+        PrivateKey.m_strKey = RSA.ToXmlString(True) 'Get xml for private key
+        RSA.Dispose() 'Release the key container
 
         Return KeyPair
 
