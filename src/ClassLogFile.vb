@@ -28,7 +28,7 @@ Public Class ClassLogFile
 
     End Sub
 
-    'contructor
+    'constructor
     Public Sub New(ByVal LogFile As String, ByVal MaxSize As Long)
 
         'call main constructor
@@ -135,10 +135,7 @@ Public Class ClassLogFile
 
     Private Function ComputerName() As String
 
-        Dim strCompname As String
-        strCompname = System.Environment.MachineName
-
-        ComputerName = strCompname
+        ComputerName = System.Environment.MachineName
 
     End Function
 

@@ -21,11 +21,7 @@ Public Class ClassSHA512
         Dim result As Byte() = shaM.ComputeHash(contents)
 
         Dim objUCSE As New UnicodeEncoding
-        Dim strValue As String = objUCSE.GetString(result)
-
-        Dim SHAOutput As String
-        SHAOutput = strValue
-        Return SHAOutput
+        Return objUCSE.GetString(result)
 
     End Function
 

@@ -324,7 +324,7 @@ Public Class FormImportRules
         Dim SQL As String
         Dim ExistingRule As RULE
         Dim i As Long
-        Dim strReplaceSQL As String, strSQL As String, strActionSQL As String
+        Dim strReplaceSQL As String, strActionSQL As String
         Dim intNewRow As Integer 'Row index of new row
         Dim lstActionValues As New List(Of Object()) 'Parameter values of each action statement
         Dim lstValues As List(Of Object())
@@ -335,8 +335,8 @@ Public Class FormImportRules
         SQL = SQL & " AND SubjectContains=?"
         SQL = SQL & " AND BodyContains=?"
         ' Boolean.ToString gives "True" or "False", which Jet accepts as boolean literals in SQL.
-        SQL = SQL & " AND StopProcessing=" & theRule.StopProcessing.ToString & ""
-        SQL = SQL & " AND IncomingRule=" & theRule.IncomingRule.ToString & ""
+        SQL = SQL & " AND StopProcessing=" & theRule.StopProcessing.ToString
+        SQL = SQL & " AND IncomingRule=" & theRule.IncomingRule.ToString
         SQL = SQL & ";"
 
         'Execute SQL query
@@ -405,20 +405,20 @@ Public Class FormImportRules
             ' of the newly inserted Rules row. For a conflict it is replaced below, when the grid
             ' row is built.
             strReplaceSQL = strReplaceSQL & "[#RuleID#], "
-            strReplaceSQL = strReplaceSQL & "" & theRule.Action.Copy(i).ToString & ", "
+            strReplaceSQL = strReplaceSQL & theRule.Action.Copy(i).ToString & ", "
             strReplaceSQL = strReplaceSQL & "?, "
             strReplaceSQL = strReplaceSQL & "?, "
             strReplaceSQL = strReplaceSQL & theRule.Action.Delete.ToString & ", "
-            strReplaceSQL = strReplaceSQL & "" & theRule.Action.MarkAsRead(i).ToString & ", "
+            strReplaceSQL = strReplaceSQL & theRule.Action.MarkAsRead(i).ToString & ", "
             strReplaceSQL = strReplaceSQL & "?, "
             strReplaceSQL = strReplaceSQL & "?); "
             ' Four values per action, in the order of the "?" above: TargetFolder, ForwardTo,
             ' ChangeImportanceTo, AutoReply. Copy, Delete and MarkAsRead are written inline as
             ' True/False.
-            lstActionValues.Add(New Object() {theRule.Action.TargetFolder(i).ToString, _
-                                              theRule.Action.ForwardTo(i).ToString, _
-                                              theRule.Action.ChangeImportanceTo(i).ToString, _
-                                              theRule.Action.AutoReply(i).ToString})
+            lstActionValues.Add(New Object() {theRule.Action.TargetFolder(i), _
+                                              theRule.Action.ForwardTo(i), _
+                                              theRule.Action.ChangeImportanceTo(i), _
+                                              theRule.Action.AutoReply(i)})
         Next
 
         'Enter to replace SQL query
@@ -454,7 +454,6 @@ Public Class FormImportRules
         Else
             'Rule is not identical to another record in the current database
             'Build SQL to insert into current database
-            strSQL = strActionSQL 'Backup new RuleActions SQL
             SQL = "INSERT INTO Rules (FromEmail, ToEmail, SubjectContains, BodyContains, IncomingRule, StopProcessing, RuleName, Priority, GroupID)"
             SQL = SQL & " VALUES (?, "
             SQL = SQL & "?, "
@@ -472,11 +471,11 @@ Public Class FormImportRules
                                         theRule.toEmail & "", _
                                         theRule.SubjectContains & "", _
                                         theRule.BodyContains & "", _
-                                        theRule.Name.ToString})
+                                        theRule.Name})
             lstValues.AddRange(lstActionValues)
 
             'Add rule actions
-            SQL = SQL & strSQL
+            SQL = SQL & strActionSQL
 
             'Add to list of new rules
             With DataGridViewNew
